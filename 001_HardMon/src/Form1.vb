@@ -152,6 +152,8 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Mono raises Load again when the hidden form is shown; the tree is set up only once.
+        If threadList.Count > 0 Then Return
 
         ' The form stays invisible, at zero opacity and out of the taskbar until the last Invoke
         ' in LoadDataAndShowForm sets Opacity, ShowInTaskbar and calls Show.
@@ -274,10 +276,10 @@ Public Class Form1
                                          ' Only the exact string "Yes" turns always-on-top on. The
                                          ' off state is saved as an empty string.
                                          TopMost = True
-                                         SetOnTopToolStripMenuItem.Checked = True
+                                         SetOnTopToolStripMenuItem1.Checked = True
                                      Else
                                          TopMost = False
-                                         SetOnTopToolStripMenuItem.Checked = False
+                                         SetOnTopToolStripMenuItem1.Checked = False
                                      End If
 
                                      ' Exact, case-sensitive match. Any other value, including
@@ -286,38 +288,38 @@ Public Class Form1
                                      If My.Settings.gridstyle = "None" Then
                                          TreeViewAdv1.GridLineStyle = GridLineStyle.None
                                          TreeViewAdv1.Invalidate()
-                                         NoneToolStripMenuItem.Checked = True
-                                         HorizontalToolStripMenuItem.Checked = False
-                                         VerticalToolStripMenuItem.Checked = False
-                                         BothToolStripMenuItem.Checked = False
+                                         NoneToolStripMenuItem1.Checked = True
+                                         HorizontalToolStripMenuItem1.Checked = False
+                                         VerticalToolStripMenuItem1.Checked = False
+                                         BothToolStripMenuItem1.Checked = False
                                      ElseIf My.Settings.gridstyle = "Horizontal" Then
                                          TreeViewAdv1.GridLineStyle = GridLineStyle.Horizontal
                                          TreeViewAdv1.Invalidate()
-                                         NoneToolStripMenuItem.Checked = False
-                                         HorizontalToolStripMenuItem.Checked = True
-                                         VerticalToolStripMenuItem.Checked = False
-                                         BothToolStripMenuItem.Checked = False
+                                         NoneToolStripMenuItem1.Checked = False
+                                         HorizontalToolStripMenuItem1.Checked = True
+                                         VerticalToolStripMenuItem1.Checked = False
+                                         BothToolStripMenuItem1.Checked = False
                                      ElseIf My.Settings.gridstyle = "Vertical" Then
                                          TreeViewAdv1.GridLineStyle = GridLineStyle.Vertical
                                          TreeViewAdv1.Invalidate()
-                                         NoneToolStripMenuItem.Checked = False
-                                         HorizontalToolStripMenuItem.Checked = False
-                                         VerticalToolStripMenuItem.Checked = True
-                                         BothToolStripMenuItem.Checked = False
+                                         NoneToolStripMenuItem1.Checked = False
+                                         HorizontalToolStripMenuItem1.Checked = False
+                                         VerticalToolStripMenuItem1.Checked = True
+                                         BothToolStripMenuItem1.Checked = False
                                      ElseIf My.Settings.gridstyle = "Both" Then
                                          TreeViewAdv1.GridLineStyle = GridLineStyle.HorizontalAndVertical
                                          TreeViewAdv1.Invalidate()
-                                         NoneToolStripMenuItem.Checked = False
-                                         HorizontalToolStripMenuItem.Checked = False
-                                         VerticalToolStripMenuItem.Checked = False
-                                         BothToolStripMenuItem.Checked = True
+                                         NoneToolStripMenuItem1.Checked = False
+                                         HorizontalToolStripMenuItem1.Checked = False
+                                         VerticalToolStripMenuItem1.Checked = False
+                                         BothToolStripMenuItem1.Checked = True
                                      Else
                                          TreeViewAdv1.GridLineStyle = GridLineStyle.HorizontalAndVertical
                                          TreeViewAdv1.Invalidate()
-                                         NoneToolStripMenuItem.Checked = False
-                                         HorizontalToolStripMenuItem.Checked = False
-                                         VerticalToolStripMenuItem.Checked = False
-                                         BothToolStripMenuItem.Checked = True
+                                         NoneToolStripMenuItem1.Checked = False
+                                         HorizontalToolStripMenuItem1.Checked = False
+                                         VerticalToolStripMenuItem1.Checked = False
+                                         BothToolStripMenuItem1.Checked = True
                                      End If
 
                                      Me.Show()
