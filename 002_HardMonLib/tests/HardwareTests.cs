@@ -1,6 +1,8 @@
+using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.Globalization;
+using System.IO;
 using System.Linq;
 using HardMonLib;
 using Xunit;
@@ -52,6 +54,105 @@ namespace HardMonLib.Tests
             double load = double.Parse(total.Value.Replace(" %", ""));
             Assert.InRange(load, 0.1, 100);
             Assert.True(sink > 0);
+            hardware.Dispose();
+        }
+        /// <summary>A made-up /sys with one battery BAT0 and a board name, handed to the WMI stand-in.</summary>
+        private static string MadeUpSys(string status)
+        {
+            string sys = Path.Combine(Path.GetTempPath(), "hardmon-sys-" + Guid.NewGuid().ToString("N"));
+            string battery = Directory.CreateDirectory(Path.Combine(sys, "class", "power_supply", "BAT0")).FullName;
+            Directory.CreateDirectory(Path.Combine(sys, "class", "power_supply", "AC"));
+            File.WriteAllText(Path.Combine(sys, "class", "power_supply", "AC", "type"), "Mains\n");
+            File.WriteAllText(Path.Combine(battery, "type"), "Battery\n");
+            File.WriteAllText(Path.Combine(battery, "model_name"), "TestCell\n");
+            File.WriteAllText(Path.Combine(battery, "status"), status + "\n");
+            File.WriteAllText(Path.Combine(battery, "voltage_now"), "12345000\n");
+            File.WriteAllText(Path.Combine(battery, "power_now"), "15500000\n");
+            Directory.CreateDirectory(Path.Combine(sys, "class", "dmi", "id"));
+            File.WriteAllText(Path.Combine(sys, "class", "dmi", "id", "board_name"), "TestBoard\n");
+            return sys;
+        }
+
+        private static HardwareNode BatteryOf(HardwareNode board)
+        {
+            return board.Children.Cast<HardwareNode>().Single(n => n.HardwareType == "Battery");
+        }
+
+        private static string Row(HardwareNode battery, string name)
+        {
+            return Category(battery, "Battery Info").Children.Single(s => s.SensorName == name).Value;
+        }
+
+        [Fact]
+        public void BatteryRowsAreComputedFromThePowerSupplyFiles()
+        {
+            string sys = MadeUpSys("Discharging");
+            Environment.SetEnvironmentVariable("HARDMON_SYS_ROOT", sys);
+            try
+            {
+                Hardware hardware = new Hardware();
+                Assert.True(hardware.HasBattery);
+                HardwareNode board = Board(hardware);
+                Assert.Equal("TestBoard", board.Name);
+                HardwareNode battery = BatteryOf(board);
+                Assert.Equal("N/A TestCell", battery.Name);
+                Assert.Equal("12.3V", Row(battery, "Voltage"));
+                Assert.Equal("15.50W", Row(battery, "Discharge rate"));
+                Assert.Equal("-", Row(battery, "Charge rate"));
+
+                File.WriteAllText(Path.Combine(sys, "class", "power_supply", "BAT0", "status"), "Charging\n");
+                battery = BatteryOf(Board(hardware));
+                Assert.Equal("15.50W", Row(battery, "Charge rate"));
+                Assert.Equal("-", Row(battery, "Discharge rate"));
+                hardware.Dispose();
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("HARDMON_SYS_ROOT", null);
+                Directory.Delete(sys, true);
+            }
+        }
+
+        [Fact]
+        public void BatteryReportGivesManufacturerChemistryCapacitiesAndHealth()
+        {
+            string sys = MadeUpSys("Discharging");
+            string report = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp.h");
+            File.WriteAllText(report, "<table>" +
+                "<tr><td><span class=\"label\">MANUFACTURER</span></td><td>Acme</td></tr>" +
+                "<tr><td><span class=\"label\">CHEMISTRY</span></td><td>LION</td></tr>" +
+                "<tr><td><span class=\"label\">DESIGN CAPACITY</span></td><td>50000 mWh</td></tr>" +
+                "<tr><td><span class=\"label\">FULL CHARGE CAPACITY</span></td><td>52000 mWh</td></tr></table>");
+            Environment.SetEnvironmentVariable("HARDMON_SYS_ROOT", sys);
+            try
+            {
+                Hardware hardware = new Hardware();
+                HardwareNode battery = BatteryOf(Board(hardware));
+                Assert.Equal("Acme TestCell", battery.Name);
+                Assert.Equal("Acme", Row(battery, "Manufacturer"));
+                Assert.Equal("Lithium Ion", Row(battery, "Chemistry"));
+                Assert.Equal("50000 mWh", Row(battery, "Design Capacity"));
+                Assert.Equal("50000 mWh", Row(battery, "Full Charge Capacity"));
+                Assert.Equal(104.0.ToString("0.00") + " %", Row(battery, "Health"));
+                hardware.Dispose();
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("HARDMON_SYS_ROOT", null);
+                File.Delete(report);
+                Directory.Delete(sys, true);
+            }
+        }
+
+        [Fact]
+        public void TotalRamIsComputedFromMemTotal()
+        {
+            string memTotal = File.ReadAllLines("/proc/meminfo").First(l => l.StartsWith("MemTotal:"));
+            double kilobytes = double.Parse(memTotal.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries)[1], CultureInfo.InvariantCulture);
+            Hardware hardware = new Hardware();
+            HardwareNode ram = Board(hardware).Children.Cast<HardwareNode>().Single(n => n.HardwareType == "RAM");
+            SensorNode total = Category(ram, "Memory").Children.Single(s => s.SensorName == "Total RAM");
+            Assert.Equal((kilobytes / 1024 / 1024).ToString("0.00") + " GB", total.Value);
             hardware.Dispose();
         }
     }
