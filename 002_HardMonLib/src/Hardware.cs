@@ -501,13 +501,13 @@ namespace HardMonLib
                         if (fullCapacity != "-")
                         {
                             // Extract numeric values to compute health
-                            Match designMatch = Regex.Match(designCapacity, @"[\d\.]+");
-                            Match fullMatch = Regex.Match(fullCapacity, @"[\d\.]+");
+                            Match designMatch = Regex.Match(designCapacity, @"[\d\.,]+");
+                            Match fullMatch = Regex.Match(fullCapacity, @"[\d\.,]+");
                             if (designMatch.Success && fullMatch.Success)
                             {
-                                // double.Parse uses the current culture; a parse failure lands in
-                                // the empty catch below, and the capacity and health rows are then
-                                // not added.
+                                // double.Parse uses the current culture and accepts its group
+                                // separator; a parse failure lands in the empty catch below, and
+                                // the capacity and health rows are then not added.
                                 double designMWh = double.Parse(designMatch.Value);
                                 double fullMWh = double.Parse(fullMatch.Value);
                                 // Cap at design capacity if full is greater

@@ -121,8 +121,8 @@ namespace HardMonLib.Tests
             File.WriteAllText(report, "<table>" +
                 "<tr><td><span class=\"label\">MANUFACTURER</span></td><td>Acme</td></tr>" +
                 "<tr><td><span class=\"label\">CHEMISTRY</span></td><td>LION</td></tr>" +
-                "<tr><td><span class=\"label\">DESIGN CAPACITY</span></td><td>50000 mWh</td></tr>" +
-                "<tr><td><span class=\"label\">FULL CHARGE CAPACITY</span></td><td>52000 mWh</td></tr></table>");
+                "<tr><td><span class=\"label\">DESIGN CAPACITY</span></td><td>48,000 mWh</td></tr>" +
+                "<tr><td><span class=\"label\">FULL CHARGE CAPACITY</span></td><td>45,120 mWh</td></tr></table>");
             Environment.SetEnvironmentVariable("HARDMON_SYS_ROOT", sys);
             try
             {
@@ -131,9 +131,14 @@ namespace HardMonLib.Tests
                 Assert.Equal("Acme TestCell", battery.Name);
                 Assert.Equal("Acme", Row(battery, "Manufacturer"));
                 Assert.Equal("Lithium Ion", Row(battery, "Chemistry"));
-                Assert.Equal("50000 mWh", Row(battery, "Design Capacity"));
-                Assert.Equal("50000 mWh", Row(battery, "Full Charge Capacity"));
-                Assert.Equal(104.0.ToString("0.00") + " %", Row(battery, "Health"));
+                Assert.Equal("48,000 mWh", Row(battery, "Design Capacity"));
+                Assert.Equal("45120 mWh", Row(battery, "Full Charge Capacity"));
+                Assert.Equal(94.0.ToString("0.00") + " %", Row(battery, "Health"));
+
+                File.WriteAllText(report, File.ReadAllText(report).Replace("45,120", "52,000"));
+                battery = BatteryOf(Board(hardware));
+                Assert.Equal("48000 mWh", Row(battery, "Full Charge Capacity"));
+                Assert.Equal(108.33.ToString("0.00") + " %", Row(battery, "Health"));
                 hardware.Dispose();
             }
             finally
