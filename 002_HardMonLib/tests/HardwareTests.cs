@@ -4,6 +4,10 @@ using System.Diagnostics;
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.NetworkInformation;
+using System.Text.RegularExpressions;
+using System.Threading;
 using HardMonLib;
 using Xunit;
 using static HardMonLib.Hardware;
@@ -158,6 +162,65 @@ namespace HardMonLib.Tests
             HardwareNode ram = Board(hardware).Children.Cast<HardwareNode>().Single(n => n.HardwareType == "RAM");
             SensorNode total = Category(ram, "Memory").Children.Single(s => s.SensorName == "Total RAM");
             Assert.Equal((kilobytes / 1024 / 1024).ToString("0.00") + " GB", total.Value);
+            hardware.Dispose();
+        }
+
+        private static string StartedServerUrl(Hardware hardware)
+        {
+            string started = null;
+            ManualResetEvent raised = new ManualResetEvent(false);
+            hardware.OnWebServerStarted += url => { started = url; raised.Set(); };
+            hardware.StartWebServerAsync(8080);
+            Assert.True(raised.WaitOne(10000), "OnWebServerStarted was not raised");
+            return started;
+        }
+
+        [Fact]
+        public void WebServerServesDashboardAndApiOnAFreePortAndNotFoundElsewhere()
+        {
+            Hardware first = new Hardware();
+            Hardware second = new Hardware();
+            try
+            {
+                string url = StartedServerUrl(first);
+                Assert.Matches(@"^http://localhost:\d+/$", url);
+                WebClient client = new WebClient();
+                string page = client.DownloadString(url);
+                Assert.Contains("<table id='t'>", page);
+                Assert.Contains("x.open('GET','/api?t='", page);
+                HardwareNode cpu = Board(first).Children.Cast<HardwareNode>().First(n => n.HardwareType == "CPU");
+                string json = client.DownloadString(url + "api");
+                Assert.StartsWith("[{", json);
+                Assert.Contains("{\"name\":\"" + cpu.Name + "\",\"groups\":{\"Clocks\":[{\"id\":\"s0\"", json);
+                Assert.Contains("],\"Loads\":[{", json);
+                Assert.Equal("404", client.DownloadString(url + "other"));
+
+                string moved = StartedServerUrl(second);
+                Assert.True(new Uri(moved).Port > new Uri(url).Port, moved + " should follow " + url);
+                Assert.Contains("\"groups\":{", client.DownloadString(moved + "API?t=1"));
+            }
+            finally
+            {
+                first.Dispose();
+                second.Dispose();
+            }
+        }
+
+        [Fact]
+        public void ActiveInterfacesGetDownloadAndUploadSpeedRowsAndLoopbackNone()
+        {
+            NetworkInterface[] interfaces = NetworkInterface.GetAllNetworkInterfaces();
+            NetworkInterface active = interfaces.First(i => i.OperationalStatus == OperationalStatus.Up && i.NetworkInterfaceType != NetworkInterfaceType.Loopback);
+            NetworkInterface loopback = interfaces.First(i => i.NetworkInterfaceType == NetworkInterfaceType.Loopback);
+            Hardware hardware = new Hardware();
+            Thread.Sleep(200);
+            List<HardwareNode> network = Board(hardware).Children.Cast<HardwareNode>().Where(n => n.HardwareType == "Network").ToList();
+            HardwareNode node = network.Single(n => n.Name == active.Description);
+            List<SensorNode> speeds = Category(node, "Network Speed").Children;
+            Assert.Equal(new[] { "Download Speed", "Upload Speed" }, speeds.Select(s => s.SensorName));
+            Assert.All(speeds, s => Assert.Matches(@"^\d+[.,]\d\d (bps|Kbps|Mbps|Gbps)$", s.Value));
+            Assert.All(speeds, s => Assert.Matches(@"^\d+[.,]\d\d (bps|Kbps|Mbps|Gbps)$", s.Max));
+            Assert.DoesNotContain(network, n => n.Name == loopback.Description);
             hardware.Dispose();
         }
     }
