@@ -141,4 +141,75 @@ Public Class Form1Tests
             HardMon.My.MySettings.Default.Save()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheIndentedTreeWithValuesAndMax()
+        Dim saved As String = Path.GetTempFileName()
+        Try
+            WithStartedForm(Sub(form)
+                                GetType(Form1).GetMethod("SaveTreeToText", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, {saved})
+                                Dim lines As String() = File.ReadAllLines(saved)
+                                Assert.Equal(Environment.MachineName, lines(0))
+                                Assert.Equal("    " & CType(form.TreeViewAdv1.Root.Children(0).Children(0).Tag, SensorNode).Name, lines(1))
+                                Assert.Contains(New String(" "c, 12) & "└─ Clocks", lines)
+                                Dim sensor As SensorNode = CType(ClocksRow(form).Children(0).Tag, SensorNode)
+                                Assert.Contains((New String(" "c, 16) & "├─ " & sensor.Name).PadRight(40) & sensor.Value.PadRight(12) & "Max: " & sensor.Max, lines)
+                            End Sub)
+        Finally
+            File.Delete(saved)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FontChosenInTheDialogIsUsedByTheTreeAndReported()
+        WithStartedForm(Sub(form)
+                            Dim family As String = Nothing
+                            After(1000, Sub()
+                                            Dim dialog As Form = Application.OpenForms.Cast(Of Form)().Single(Function(open) open.Text = "Font")
+                                            Dim lists As List(Of ListBox) = dialog.Controls.OfType(Of ListBox)().ToList()
+                                            Dim sizes As ListBox = lists.Single(Function(list) list.Items.Contains("14"))
+                                            Dim families As ListBox = lists.Single(Function(list) list IsNot sizes AndAlso Not list.Items.Contains("Bold"))
+                                            families.SelectedIndex = If(families.SelectedIndex = 0, 1, 0)
+                                            family = CStr(families.SelectedItem)
+                                            sizes.SelectedItem = "14"
+                                            dialog.Controls.OfType(Of Button)().Single(Function(button) button.Text = "OK").PerformClick()
+                                        End Sub)
+                            form.FontToolStripMenuItem1.PerformClick()
+                            Assert.Equal(family, form.TreeViewAdv1.Font.Name)
+                            Assert.Equal(14.0F, form.TreeViewAdv1.Font.Size)
+                            Assert.All(form.TreeViewAdv1.NodeControls.OfType(Of NodeControls.NodeTextBox)(), Sub(text) Assert.Same(form.TreeViewAdv1.Font, text.Font))
+                            Assert.Equal("Font Changed to " & family & " 14", form.lbstatus1.Text)
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RefreshRebuildsTheTreeWithNewRowsAndReportsTheTime()
+        WithStartedForm(Sub(form)
+                            Dim machine As TreeNodeAdv = form.TreeViewAdv1.Root.Children(0)
+                            Dim sensor As Object = ClocksRow(form).Children(0).Tag
+                            form.RefreshToolStripMenuItem1.PerformClick()
+                            Assert.NotSame(machine.Tag, form.TreeViewAdv1.Root.Children(0).Tag)
+                            Dim rebuilt As TreeNodeAdv = ClocksRow(form).Children(0)
+                            Assert.NotSame(sensor, rebuilt.Tag)
+                            Assert.EndsWith(" MHz", CType(rebuilt.Tag, SensorNode).Value)
+                            Assert.Matches("^Monitoring Data refreshed at \d\d:\d\d:\d\d$", form.lbstatus1.Text)
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ExitRemovesTheTemporaryFilesAndStopsTheWebServer()
+        Dim report As String = Path.Combine(Application.StartupPath, "temp.h")
+        Dim debugJson As String = Path.Combine(Application.StartupPath, "hardmon_debug.json")
+        Dim url As String = Nothing
+        WithStartedForm(Sub(form)
+                            File.WriteAllText(report, "<table></table>")
+                            File.WriteAllText(debugJson, "[]")
+                            url = form.urls
+                            Assert.Contains("""groups""", New Net.WebClient().DownloadString(url & "api"))
+                            form.ExitToolStripMenuItem1.PerformClick()
+                        End Sub)
+        Assert.False(File.Exists(report))
+        Assert.False(File.Exists(debugJson))
+        Assert.Throws(Of Net.WebException)(Function() New Net.WebClient().DownloadString(url))
+    End Sub
 End Class
