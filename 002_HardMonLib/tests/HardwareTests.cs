@@ -6,7 +6,6 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.NetworkInformation;
-using System.Text.RegularExpressions;
 using System.Threading;
 using HardMonLib;
 using Xunit;
@@ -218,8 +217,8 @@ namespace HardMonLib.Tests
             HardwareNode node = network.Single(n => n.Name == active.Description);
             List<SensorNode> speeds = Category(node, "Network Speed").Children;
             Assert.Equal(new[] { "Download Speed", "Upload Speed" }, speeds.Select(s => s.SensorName));
-            Assert.All(speeds, s => Assert.Matches(@"^\d+[.,]\d\d (bps|Kbps|Mbps|Gbps)$", s.Value));
-            Assert.All(speeds, s => Assert.Matches(@"^\d+[.,]\d\d (bps|Kbps|Mbps|Gbps)$", s.Max));
+            string rate = @"^\d+[.,]\d\d (bps|Kbps|Mbps|Gbps)$";
+            Assert.All(speeds, s => { Assert.Matches(rate, s.Value); Assert.Matches(rate, s.Max); });
             Assert.DoesNotContain(network, n => n.Name == loopback.Description);
             hardware.Dispose();
         }
