@@ -242,8 +242,10 @@ namespace HardMonLib
         /// network and battery nodes. It then filters and orders them by type and places them under
         /// a mainboard node inside a single system node. Each call also restarts the network
         /// sampling window, so all callers share one interval and each call measures only the time
-        /// since the previous one.
+        /// since the previous one. Calls are serialized on the instance, so the window's timer and
+        /// the web request thread never update the snapshot and the peaks at the same time.
         /// </summary>
+        [MethodImpl(MethodImplOptions.Synchronized)]
         public List<HardwareNode> GetAllHardwareData()
         {
             List<HardwareNode> allNodes = new List<HardwareNode>();
@@ -889,6 +891,7 @@ namespace HardMonLib
             string sensorName = this.GetFormattedSensorName(sensor);
             string sensorValue = "N/A";
             string sensorMax = "N/A";
+            string sensorMin = "N/A";
             if (sensor.Value.HasValue)
             {
                 sensorValue = this.FormatSensorValue(sensor.Value.Value, sensor.SensorType);
@@ -897,7 +900,11 @@ namespace HardMonLib
             {
                 sensorMax = this.FormatSensorValue(sensor.Max.Value, sensor.SensorType);
             }
-            return new SensorNode(sensorName, sensorValue, sensorMax);
+            if (sensor.Min.HasValue)
+            {
+                sensorMin = this.FormatSensorValue(sensor.Min.Value, sensor.SensorType);
+            }
+            return new SensorNode(sensorName, sensorValue, sensorMax) { Min = sensorMin };
         }
         
         /// <summary>
@@ -930,8 +937,8 @@ namespace HardMonLib
         }
         
         /// <summary>
-        /// Formats a raw float with a fixed unit chosen by sensor type. Data values are divided by
-        /// 1024, so 8192 prints as "8.00 GB"; types not listed use the default float text with no
+        /// Formats a raw float with a fixed unit chosen by sensor type. Data values already come in
+        /// gigabytes, so 8 prints as "8.00 GB"; types not listed use the default float text with no
         /// unit.
         /// </summary>
         private string FormatSensorValue(float value, OpenHardwareMonitor.Hardware.SensorType sensorType)
@@ -945,7 +952,7 @@ namespace HardMonLib
                 case OpenHardwareMonitor.Hardware.SensorType.Load:
                     return value.ToString("0.0") + " %";
                 case OpenHardwareMonitor.Hardware.SensorType.Data:
-                    return (value / 1024f).ToString("0.00") + " GB";
+                    return value.ToString("0.00") + " GB";
                 case OpenHardwareMonitor.Hardware.SensorType.Power:
                     return value.ToString("0.00") + " W";
                 case OpenHardwareMonitor.Hardware.SensorType.Fan:
@@ -991,9 +998,10 @@ namespace HardMonLib
         {
             try
             {
-                var pc = new PerformanceCounter("Memory", "Available MBytes");
-                
-                return (ulong)Math.Round((double)(pc.NextValue() * 1024 * 1024));
+                using (var pc = new PerformanceCounter("Memory", "Available MBytes"))
+                {
+                    return (ulong)Math.Round((double)(pc.NextValue() * 1024 * 1024));
+                }
             }
             catch (Exception ex)
             {
@@ -1184,10 +1192,11 @@ namespace HardMonLib
                 }
                 catch (System.Net.HttpListenerException ex)
                 {
-                    // An HttpListenerException, such as the one raised when StopWebServer stops
-                    // the listener during GetContext, ends the loop. Other errors are ignored, and
-                    // the loop waits for the next request.
-                    break;
+                    // An HttpListenerException ends the loop once the listener has stopped, as when
+                    // StopWebServer stops it during GetContext. One from a client that left while
+                    // its response was written, and other errors, are ignored, and the loop waits
+                    // for the next request.
+                    if (!webServer.IsListening) break;
                 }
                 catch (Exception ex)
                 {
@@ -1249,10 +1258,10 @@ namespace HardMonLib
                             {
                                 SensorNode s = group.Children[i];
                                 if (i > 0) sb.Append(",");
-                                // value and max hold the formatted strings from SensorNode, which
-                                // already carry their units, and unit is written as an empty
-                                // string.
-                                sb.Append("{\"id\":\"s" + id + "\",\"name\":\"" + JsonEscape(s.SensorName == null ? null : s.SensorName.Replace("\"", "")) + "\",\"value\":\"" + JsonEscape(s.Value) + "\",\"min\":\"" + JsonEscape(s.Max) + "\",\"max\":\"" + JsonEscape(s.Max) + "\",\"unit\":\"\"}");
+                                // value, min and max hold the formatted strings from
+                                // SensorNode, which already carry their units, and unit is
+                                // written as an empty string.
+                                sb.Append("{\"id\":\"s" + id + "\",\"name\":\"" + JsonEscape(s.SensorName == null ? null : s.SensorName.Replace("\"", "")) + "\",\"value\":\"" + JsonEscape(s.Value) + "\",\"min\":\"" + JsonEscape(s.Min) + "\",\"max\":\"" + JsonEscape(s.Max) + "\",\"unit\":\"\"}");
                                 id++;
                             }
                             sb.Append("]");
@@ -1539,6 +1548,7 @@ namespace HardMonLib
             private string _SensorName;
             private string _Value;
             private string _Max;
+            private string _Min;
 
             public string SensorName
             {
@@ -1556,6 +1566,16 @@ namespace HardMonLib
             {
                 get { return this._Max; }
                 set { this._Max = value; }
+            }
+
+            /// <summary>
+            /// Formatted lowest reading of an OpenHardwareMonitor sensor; null on the rows computed
+            /// here, which have no minimum.
+            /// </summary>
+            public string Min
+            {
+                get { return this._Min; }
+                set { this._Min = value; }
             }
 
             public SensorNode(string name, string value, string max)

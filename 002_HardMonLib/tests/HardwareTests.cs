@@ -6,6 +6,7 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.NetworkInformation;
+using System.Text.RegularExpressions;
 using System.Threading;
 using HardMonLib;
 using Xunit;
@@ -188,10 +189,15 @@ namespace HardMonLib.Tests
                 Assert.Contains("<table id='t'>", page);
                 Assert.Contains("x.open('GET','/api?t='", page);
                 HardwareNode cpu = Board(first).Children.Cast<HardwareNode>().First(n => n.HardwareType == "CPU");
+                client.DownloadString(url + "api");
+                Thread.Sleep(200);
                 string json = client.DownloadString(url + "api");
                 Assert.StartsWith("[{", json);
                 Assert.Contains("{\"name\":\"" + cpu.Name + "\",\"groups\":{\"Clocks\":[{\"id\":\"s0\"", json);
                 Assert.Contains("],\"Loads\":[{", json);
+                // after several readings some sensor's lowest and highest differ
+                MatchCollection readings = Regex.Matches(json, "\"min\":\"([^\"]+)\",\"max\":\"([^\"]+)\"");
+                Assert.Contains(readings.Cast<Match>(), m => m.Groups[1].Value != m.Groups[2].Value);
                 Assert.Equal("404", client.DownloadString(url + "other"));
 
                 string moved = StartedServerUrl(second);

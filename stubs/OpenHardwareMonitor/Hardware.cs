@@ -22,6 +22,7 @@ namespace OpenHardwareMonitor.Hardware
         SensorType SensorType { get; }
         float? Value { get; }
         float? Max { get; }
+        float? Min { get; }
         IHardware Hardware { get; }
     }
 
@@ -85,14 +86,17 @@ namespace OpenHardwareMonitor.Hardware
         public SensorType SensorType { get; private set; }
         public float? Value { get; private set; }
         public float? Max { get; private set; }
+        public float? Min { get; private set; }
         public IHardware Hardware { get; private set; }
 
-        /// <summary>Sets the reading; Max keeps the highest reading since Open.</summary>
+        /// <summary>Sets the reading; Max and Min keep the highest and lowest since Open.</summary>
         public void Set(float? value)
         {
             Value = value;
             if (value.HasValue && (!Max.HasValue || value.Value > Max.Value))
                 Max = value;
+            if (value.HasValue && (!Min.HasValue || value.Value < Min.Value))
+                Min = value;
         }
     }
 
@@ -241,9 +245,9 @@ namespace OpenHardwareMonitor.Hardware
             float total, free;
             if (!kb.TryGetValue("MemTotal", out total) || total <= 0) return;
             if (!kb.TryGetValue("MemAvailable", out free)) free = kb["MemFree"];
-            // Data readings are in MB, the unit that HardMonLib divides by 1024 to show GB.
-            used.Set((total - free) / 1024f);
-            available.Set(free / 1024f);
+            // Data readings are in GB, the unit that HardMonLib shows them in.
+            used.Set((total - free) / 1024f / 1024f);
+            available.Set(free / 1024f / 1024f);
             load.Set(100f * (total - free) / total);
         }
     }
