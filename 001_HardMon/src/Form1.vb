@@ -489,9 +489,11 @@ Public Class Form1
     Private Sub updateTimer_Tick(sender As Object, e As EventArgs) Handles updateTimer.Tick
         updateTimer.Stop()
 
-        ' Start update in new thread
+        ' Start update in new thread. Finished threads are dropped first, so the list keeps only
+        ' the ones that may still run.
         Dim updateThread As New Thread(AddressOf UpdateSensorValuesThread)
         updateThread.IsBackground = True
+        threadList.RemoveAll(Function(worker) Not worker.IsAlive)
         threadList.Add(updateThread)
         updateThread.Start()
     End Sub
@@ -640,8 +642,11 @@ Public Class Form1
         model.Nodes.Clear()
         nodeIndex.Clear()
 
-        ' Build initial tree dengan data terbaru
+        ' Build initial tree dengan data terbaru. The previous monitor is disposed, which also
+        ' stops its web server, and the new one serves the page and API in its place.
+        hardwareMonitor.Dispose()
         hardwareMonitor = New Hardware()
+        hardwareMonitor.StartWebServerAsync(8080)
         If hardwareMonitor.HasBattery Then
             CreateBatteryReport()
         End If

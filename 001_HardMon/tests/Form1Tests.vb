@@ -184,16 +184,28 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub RefreshRebuildsTheTreeWithNewRowsAndReportsTheTime()
+        Dim url As String = Nothing
         WithStartedForm(Sub(form)
                             Dim machine As TreeNodeAdv = form.TreeViewAdv1.Root.Children(0)
                             Dim sensor As Object = ClocksRow(form).Children(0).Tag
+                            url = form.urls
+                            form.urls = Nothing
                             form.RefreshToolStripMenuItem1.PerformClick()
                             Assert.NotSame(machine.Tag, form.TreeViewAdv1.Root.Children(0).Tag)
                             Dim rebuilt As TreeNodeAdv = ClocksRow(form).Children(0)
                             Assert.NotSame(sensor, rebuilt.Tag)
                             Assert.EndsWith(" MHz", CType(rebuilt.Tag, SensorNode).Value)
                             Assert.Matches("^Monitoring Data refreshed at \d\d:\d\d:\d\d$", form.lbstatus1.Text)
+                            ' the new monitor serves the API in its turn
+                            Dim deadline As Date = Now.AddSeconds(10)
+                            While form.urls Is Nothing AndAlso Now < deadline
+                                Application.DoEvents()
+                                Thread.Sleep(50)
+                            End While
+                            Assert.Contains("""groups""", New Net.WebClient().DownloadString(form.urls & "api"))
                         End Sub)
+        ' once the window has closed, no monitor from before the refresh still serves
+        Assert.Throws(Of Net.WebException)(Function() New Net.WebClient().DownloadString(url))
     End Sub
 
     <Fact>
