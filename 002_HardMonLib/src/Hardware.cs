@@ -9,7 +9,6 @@
  * JSON once a second; Dispose stops the listener before closing the OpenHardwareMonitor computer.
  */
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
@@ -21,8 +20,6 @@ using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using System.Runtime.CompilerServices;
-using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
 using System.Text.RegularExpressions;
 using OpenHardwareMonitor.Hardware;
 
@@ -1238,10 +1235,9 @@ namespace HardMonLib
             {
                 foreach (object child in hw.Children)
                 {
-                    // The system node's Children is a List<object>. The mainboard entry's Children
-                    // is read by name through Visual Basic late binding, and each item of that
-                    // list is then cast to HardwareNode.
-                    foreach (HardwareNode sub in (System.Collections.IEnumerable)NewLateBinding.LateGet(child, null, "Children", new object[] { }, null, null, null))
+                    // The system node's Children is a List<object>: its mainboard entry is cast to
+                    // HardwareNode, and so is each item of the mainboard's Children.
+                    foreach (HardwareNode sub in ((HardwareNode)child).Children)
                     {
                         if (!firstHW) sb.Append(",");
                         firstHW = false;
