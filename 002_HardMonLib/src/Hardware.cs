@@ -71,11 +71,6 @@ namespace HardMonLib
         private List<IHardware> webHardwareList;
         public delegate void OnWebServerStartedEventHandler(string url);
         /// <summary>
-        /// Backing delegate for OnWebServerStarted, raised once from StartWebServerThread with the
-        /// server URL.
-        /// </summary>
-        private OnWebServerStartedEventHandler OnWebServerStartedEvent;
-        /// <summary>
         /// Highest download and upload rates seen per interface id, in bytes per second, kept from
         /// construction onward and shown as each speed sensor's max.
         /// </summary>
@@ -88,22 +83,11 @@ namespace HardMonLib
         /// only read here, and when it is absent the battery details parsed from it are left out.
         /// </summary>
         private string batteryReportPath;
-        
-        public event OnWebServerStartedEventHandler OnWebServerStarted
-        {
-            // Synchronized accessors lock the instance, so handlers added and removed from
-            // different threads do not lose a subscription.
-            [MethodImpl(MethodImplOptions.Synchronized)]
-            add
-            {
-                this.OnWebServerStartedEvent += value;
-            }
-            [MethodImpl(MethodImplOptions.Synchronized)]
-            remove
-            {
-                this.OnWebServerStartedEvent -= value;
-            }
-        }
+
+        /// <summary>
+        /// Raised once from StartWebServerThread with the server URL.
+        /// </summary>
+        public event OnWebServerStartedEventHandler OnWebServerStarted;
 
         public bool HasBattery
         {
@@ -1056,9 +1040,9 @@ namespace HardMonLib
             // on this background thread, so UI code in a handler has to marshal back to its own
             // thread.
             System.Threading.Thread.Sleep(300);
-            if (this.OnWebServerStartedEvent != null)
+            if (this.OnWebServerStarted != null)
             {
-                this.OnWebServerStartedEvent(this.GetWebServerURL());
+                this.OnWebServerStarted(this.GetWebServerURL());
             }
         }
         
@@ -1478,27 +1462,11 @@ namespace HardMonLib
         /// </summary>
         public class HardwareNode
         {
-            private string _Name;
-            private string _HardwareType;
-            private List<object> _Children;
+            public string Name { get; set; }
 
-            public string Name
-            {
-                get { return this._Name; }
-                set { this._Name = value; }
-            }
+            public string HardwareType { get; set; }
 
-            public string HardwareType
-            {
-                get { return this._HardwareType; }
-                set { this._HardwareType = value; }
-            }
-
-            public List<object> Children
-            {
-                get { return this._Children; }
-                set { this._Children = value; }
-            }
+            public List<object> Children { get; set; }
 
             public HardwareNode(string name, string type)
             {
@@ -1513,20 +1481,9 @@ namespace HardMonLib
         /// </summary>
         public class SensorCategoryNode
         {
-            private string _CategoryName;
-            private List<SensorNode> _Children;
+            public string CategoryName { get; set; }
 
-            public string CategoryName
-            {
-                get { return this._CategoryName; }
-                set { this._CategoryName = value; }
-            }
-
-            public List<SensorNode> Children
-            {
-                get { return this._Children; }
-                set { this._Children = value; }
-            }
+            public List<SensorNode> Children { get; set; }
 
             public SensorCategoryNode(string name)
             {
@@ -1541,38 +1498,17 @@ namespace HardMonLib
         /// </summary>
         public class SensorNode
         {
-            private string _SensorName;
-            private string _Value;
-            private string _Max;
-            private string _Min;
+            public string SensorName { get; set; }
 
-            public string SensorName
-            {
-                get { return this._SensorName; }
-                set { this._SensorName = value; }
-            }
+            public string Value { get; set; }
 
-            public string Value
-            {
-                get { return this._Value; }
-                set { this._Value = value; }
-            }
-
-            public string Max
-            {
-                get { return this._Max; }
-                set { this._Max = value; }
-            }
+            public string Max { get; set; }
 
             /// <summary>
             /// Formatted lowest reading of an OpenHardwareMonitor sensor; null on the rows computed
             /// here, which have no minimum.
             /// </summary>
-            public string Min
-            {
-                get { return this._Min; }
-                set { this._Min = value; }
-            }
+            public string Min { get; set; }
 
             public SensorNode(string name, string value, string max)
             {
