@@ -36,7 +36,7 @@ namespace HardMonLib
         /// Opened in the constructor, then closed and set to null in Dispose, so sensor reads
         /// belong before Dispose.
         /// </summary>
-        private OpenHardwareMonitor.Hardware.Computer computer;
+        private Computer computer;
         /// <summary>
         /// Byte counters from the previous sample, one entry per interface that was up, paired with
         /// lastUpdateTime to turn counter differences into per-second rates; both are replaced at
@@ -54,7 +54,7 @@ namespace HardMonLib
         /// whole battery section and is exposed through HasBattery.
         /// </summary>
         private bool hasBatteryHardware;
-        private System.Net.HttpListener webServer;
+        private HttpListener webServer;
         private Thread webServerThread;
         /// <summary>
         /// Loop flag for HandleWebRequest; StopWebServer clears it before stopping the listener.
@@ -112,9 +112,9 @@ namespace HardMonLib
             this.webHardwareList = new List<IHardware>();
             this.maxChargeRate = 0;
             this.maxDischargeRate = 0;
-            this.batteryReportPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp.h");
+            this.batteryReportPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "temp.h");
 
-            this.computer = new OpenHardwareMonitor.Hardware.Computer();
+            this.computer = new Computer();
             this.computer.CPUEnabled = true;
             this.computer.GPUEnabled = true;
             this.computer.RAMEnabled = true;
@@ -150,8 +150,7 @@ namespace HardMonLib
         {
             try
             {
-                NetworkInterface[] os1 = NetworkInterface.GetAllNetworkInterfaces();
-                foreach (NetworkInterface iface in os1)
+                foreach (NetworkInterface iface in NetworkInterface.GetAllNetworkInterfaces())
                 {
                     // Any non-loopback interface counts here, whatever its operational status; the
                     // Up filter is applied later when rates are read.
@@ -194,10 +193,9 @@ namespace HardMonLib
         {
             try
             {
-                NetworkInterface[] os1 = NetworkInterface.GetAllNetworkInterfaces();
-                foreach (NetworkInterface iface in os1)
+                foreach (NetworkInterface iface in NetworkInterface.GetAllNetworkInterfaces())
                 {
-                    if (iface.OperationalStatus == System.Net.NetworkInformation.OperationalStatus.Up && iface.NetworkInterfaceType != NetworkInterfaceType.Loopback)
+                    if (iface.OperationalStatus == OperationalStatus.Up && iface.NetworkInterfaceType != NetworkInterfaceType.Loopback)
                     {
                         var stats = iface.GetIPv4Statistics();
                         InterfaceStats ifStats = new InterfaceStats();
@@ -231,8 +229,7 @@ namespace HardMonLib
         {
             List<HardwareNode> allNodes = new List<HardwareNode>();
             
-            IHardware[] computerHardware = computer.Hardware;
-            foreach (IHardware hardware in computerHardware)
+            foreach (IHardware hardware in computer.Hardware)
             {
                 // GetHardwareNode returns null for hardware that yields no categories, so such
                 // items are dropped here.
@@ -254,7 +251,7 @@ namespace HardMonLib
                     
                     foreach (NetworkInterface iface in interfaces)
                     {
-                        if (iface.OperationalStatus == System.Net.NetworkInformation.OperationalStatus.Up && iface.NetworkInterfaceType != NetworkInterfaceType.Loopback)
+                        if (iface.OperationalStatus == OperationalStatus.Up && iface.NetworkInterfaceType != NetworkInterfaceType.Loopback)
                         {
                             HardwareNode node = new HardwareNode(iface.Description, "Network");
                             SensorCategoryNode speedCategory = new SensorCategoryNode("Network Speed");
@@ -285,8 +282,8 @@ namespace HardMonLib
                             double seconds = (DateTime.Now - this.lastUpdateTime).TotalSeconds;
                             if (seconds > 0 && last != null)
                             {
-                                double downloadBytesPerSec = (double)(current.BytesReceived - last.BytesReceived) / seconds;
-                                double uploadBytesPerSec = (double)(current.BytesSent - last.BytesSent) / seconds;
+                                double downloadBytesPerSec = (current.BytesReceived - last.BytesReceived) / seconds;
+                                double uploadBytesPerSec = (current.BytesSent - last.BytesSent) / seconds;
                                 // A peak starts at 0 the first time an id gets a rate and only
                                 // ever rises, so the max column shows the highest rate since
                                 // construction.
@@ -373,9 +370,9 @@ namespace HardMonLib
                 {
                     // The report is read on every call. A missing or unreadable file leaves html
                     // empty, which skips every row parsed from the report below.
-                    if (System.IO.File.Exists(this.batteryReportPath))
+                    if (File.Exists(this.batteryReportPath))
                     {
-                        html = System.IO.File.ReadAllText(this.batteryReportPath);
+                        html = File.ReadAllText(this.batteryReportPath);
                     }
                 }
                 catch (Exception ex)
@@ -526,12 +523,11 @@ namespace HardMonLib
             // Hardware whose type string is not listed, such as the OpenHardwareMonitor mainboard
             // item, is dropped even though its group was enabled.
             string[] validTypes = new string[] { "CPU", "GpuNvidia", "GpuAti", "RAM", "HDD", "Battery", "Network" };
-            List<string> validList = new List<string>(validTypes);
             List<HardwareNode> validNodes = new List<HardwareNode>();
             
             // The outer loop over types keeps the fixed type order; within one type, nodes keep
             // the order in which they were added.
-            foreach (string type in validList)
+            foreach (string type in validTypes)
             {
                 foreach (HardwareNode n in allNodes)
                 {
@@ -542,7 +538,7 @@ namespace HardMonLib
                 }
             }
             
-            string machineName = System.Environment.MachineName;
+            string machineName = Environment.MachineName;
             // Falls back to "Mainboard" when WMI returns no Product or the query fails.
             string motherboardName = "Mainboard";
             try
@@ -574,9 +570,7 @@ namespace HardMonLib
             systemNode.Children.Add(mainboardNode);
             // The caller receives a one-element list; GetWebJSON depends on this two-level
             // wrapping, system and then mainboard, to reach the hardware nodes.
-            List<HardwareNode> reordered = new List<HardwareNode>();
-            reordered.Add(systemNode);
-            return reordered;
+            return new List<HardwareNode> { systemNode };
         }
         
         /// <summary>
@@ -633,7 +627,7 @@ namespace HardMonLib
             }
             catch (Exception ex)
             {
-                System.Diagnostics.Debug.WriteLine("Error parsing " + fieldName + ": " + ex.Message);
+                Debug.WriteLine("Error parsing " + fieldName + ": " + ex.Message);
             }
             return defaultValue;
         }
@@ -653,11 +647,11 @@ namespace HardMonLib
             
             if (code == "LION" || code == "LIION" || code == "LI" || code == "LI-I" || code == "I")
                 return "Lithium Ion";
-            if (code == "LIPO" || code == "LIPO")
+            if (code == "LIPO")
                 return "Lithium Polymer";
-            if (code == "NICD" || code == "NICD")
+            if (code == "NICD")
                 return "Nickel Cadmium";
-            if (code == "NIMH" || code == "NIMH")
+            if (code == "NIMH")
                 return "Nickel Metal Hydride";
             
             return chemistryCode;
@@ -674,8 +668,7 @@ namespace HardMonLib
             // separately because its sensors are collected too.
             hardware.Update();
             
-            IHardware[] subHardware = hardware.SubHardware;
-            foreach (IHardware sub in subHardware)
+            foreach (IHardware sub in hardware.SubHardware)
             {
                 sub.Update();
             }
@@ -813,20 +806,20 @@ namespace HardMonLib
         /// </summary>
         private string FormatNetworkSpeed(double bytesPerSecond)
         {
-            double bps = (double)bytesPerSecond * 8;
+            double bps = bytesPerSecond * 8;
             if (bps >= 1000000000)
             {
-                double gbps = (double)bps / 1000000000;
+                double gbps = bps / 1000000000;
                 return gbps.ToString("0.00") + " Gbps";
             }
             else if (bps >= 1000000)
             {
-                double mbps = (double)bps / 1000000;
+                double mbps = bps / 1000000;
                 return mbps.ToString("0.00") + " Mbps";
             }
             else if (bps >= 1000)
             {
-                double kbps = (double)bps / 1000;
+                double kbps = bps / 1000;
                 return kbps.ToString("0.00") + " Kbps";
             }
             else
@@ -839,19 +832,16 @@ namespace HardMonLib
         /// Flattens the item's own sensors followed by those of each direct sub-hardware; deeper
         /// levels are not visited.
         /// </summary>
-        private IEnumerable<OpenHardwareMonitor.Hardware.ISensor> GetAllSensors(OpenHardwareMonitor.Hardware.IHardware hardware)
+        private IEnumerable<ISensor> GetAllSensors(IHardware hardware)
         {
-            List<OpenHardwareMonitor.Hardware.ISensor> allSensors = new List<OpenHardwareMonitor.Hardware.ISensor>();
-            OpenHardwareMonitor.Hardware.ISensor[] sensors = hardware.Sensors;
-            foreach (OpenHardwareMonitor.Hardware.ISensor sensor in sensors)
+            List<ISensor> allSensors = new List<ISensor>();
+            foreach (ISensor sensor in hardware.Sensors)
             {
                 allSensors.Add(sensor);
             }
-            IHardware[] subHardware = hardware.SubHardware;
-            foreach (IHardware sub in subHardware)
+            foreach (IHardware sub in hardware.SubHardware)
             {
-                OpenHardwareMonitor.Hardware.ISensor[] subSensors = sub.Sensors;
-                foreach (OpenHardwareMonitor.Hardware.ISensor sensor in subSensors)
+                foreach (ISensor sensor in sub.Sensors)
                 {
                     allSensors.Add(sensor);
                 }
@@ -863,7 +853,7 @@ namespace HardMonLib
         /// Value and Max are formatted independently, so a sensor without a current reading or
         /// without a recorded max shows "N/A" in that column.
         /// </summary>
-        private SensorNode CreateSensorNode(OpenHardwareMonitor.Hardware.ISensor sensor)
+        private SensorNode CreateSensorNode(ISensor sensor)
         {
             if (sensor == null)
             {
@@ -894,7 +884,7 @@ namespace HardMonLib
         /// Example: "CPU Total" becomes "Total" and "Fan #1" becomes "#1"; a name made only of such
         /// a word becomes empty.
         /// </summary>
-        private string GetFormattedSensorName(OpenHardwareMonitor.Hardware.ISensor sensor)
+        private string GetFormattedSensorName(ISensor sensor)
         {
             string name = sensor.Name;
             if (name.StartsWith("CPU ", StringComparison.OrdinalIgnoreCase))
@@ -922,23 +912,23 @@ namespace HardMonLib
         /// gigabytes, so 8 prints as "8.00 GB"; types not listed use the default float text with no
         /// unit.
         /// </summary>
-        private string FormatSensorValue(float value, OpenHardwareMonitor.Hardware.SensorType sensorType)
+        private string FormatSensorValue(float value, SensorType sensorType)
         {
             switch (sensorType)
             {
-                case OpenHardwareMonitor.Hardware.SensorType.Temperature:
+                case SensorType.Temperature:
                     return value.ToString("0.0") + "°C";
-                case OpenHardwareMonitor.Hardware.SensorType.Clock:
+                case SensorType.Clock:
                     return value.ToString("0") + " MHz";
-                case OpenHardwareMonitor.Hardware.SensorType.Load:
+                case SensorType.Load:
                     return value.ToString("0.0") + " %";
-                case OpenHardwareMonitor.Hardware.SensorType.Data:
+                case SensorType.Data:
                     return value.ToString("0.00") + " GB";
-                case OpenHardwareMonitor.Hardware.SensorType.Power:
+                case SensorType.Power:
                     return value.ToString("0.00") + " W";
-                case OpenHardwareMonitor.Hardware.SensorType.Fan:
+                case SensorType.Fan:
                     return value.ToString("0") + " RPM";
-                case OpenHardwareMonitor.Hardware.SensorType.Voltage:
+                case SensorType.Voltage:
                     return value.ToString("0.00") + " V";
                 default:
                     return value.ToString();
@@ -981,7 +971,7 @@ namespace HardMonLib
             {
                 using (var pc = new PerformanceCounter("Memory", "Available MBytes"))
                 {
-                    return (ulong)Math.Round((double)(pc.NextValue() * 1024 * 1024));
+                    return (ulong)Math.Round(pc.NextValue() * 1024 * 1024);
                 }
             }
             catch (Exception ex)
@@ -1039,7 +1029,7 @@ namespace HardMonLib
             // Waits 300 ms after the listener has started before raising the event. Handlers run
             // on this background thread, so UI code in a handler has to marshal back to its own
             // thread.
-            System.Threading.Thread.Sleep(300);
+            Thread.Sleep(300);
             if (this.OnWebServerStarted != null)
             {
                 this.OnWebServerStarted(this.GetWebServerURL());
@@ -1073,7 +1063,7 @@ namespace HardMonLib
             {
                 try
                 {
-                    System.Net.HttpListener testListener = new System.Net.HttpListener();
+                    HttpListener testListener = new HttpListener();
                     testListener.Prefixes.Add("http://localhost:" + port.ToString() + "/");
                     testListener.Start();
                     testListener.Stop();
@@ -1094,8 +1084,7 @@ namespace HardMonLib
         private void RefreshWebHardware()
         {
             webHardwareList.Clear();
-            var computerHardware = computer.Hardware;
-            foreach (var hardware in computerHardware)
+            foreach (var hardware in computer.Hardware)
             {
                 hardware.Update();
                 webHardwareList.Add(hardware);
@@ -1117,7 +1106,7 @@ namespace HardMonLib
         /// </summary>
         private void StartWebServerCore()
         {
-            webServer = new System.Net.HttpListener();
+            webServer = new HttpListener();
             string prefix = "http://+:" + this.webServerPort.ToString() + "/";
             webServer.Prefixes.Add(prefix);
             webServer.Start();
@@ -1141,7 +1130,7 @@ namespace HardMonLib
                     var context = webServer.GetContext();
                     var req = context.Request;
                     var res = context.Response;
-                    res.ContentEncoding = System.Text.Encoding.UTF8;
+                    res.ContentEncoding = Encoding.UTF8;
                     // These no-cache headers, together with the page's timestamped query, keep
                     // browsers from reusing an old feed.
                     res.Headers.Add("Cache-Control", "no-cache, no-store, must-revalidate");
@@ -1167,11 +1156,11 @@ namespace HardMonLib
                         content = "404";
                         res.ContentType = "text/plain";
                     }
-                    byte[] bytes = System.Text.Encoding.UTF8.GetBytes(content);
+                    byte[] bytes = Encoding.UTF8.GetBytes(content);
                     res.OutputStream.Write(bytes, 0, bytes.Length);
                     res.OutputStream.Close();
                 }
-                catch (System.Net.HttpListenerException ex)
+                catch (HttpListenerException ex)
                 {
                     // An HttpListenerException ends the loop once the listener has stopped, as when
                     // StopWebServer stops it during GetContext. One from a client that left while
@@ -1234,7 +1223,7 @@ namespace HardMonLib
                             if (!firstGroup) sb.Append(",");
                             firstGroup = false;
                             sb.Append("\"" + JsonEscape(group.CategoryName) + "\":[");
-                            for (int i = 0; i <= group.Children.Count - 1; i++)
+                            for (int i = 0; i < group.Children.Count; i++)
                             {
                                 SensorNode s = group.Children[i];
                                 if (i > 0) sb.Append(",");
