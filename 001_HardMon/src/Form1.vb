@@ -52,8 +52,8 @@ Public Class Form1
     ''' </summary>
     Private nodeIndex As Dictionary(Of String, SensorNode) = New Dictionary(Of String, SensorNode)()
     Private threadList As List(Of Thread) = New List(Of Thread)()
-    Public ports As String
-    Public urls As String
+    Public webServerPort As String
+    Public webServerUrl As String
 
     Sub CreateBatteryReport()
         ' The report goes into the application folder, which must be writable. FormClosing deletes
@@ -837,7 +837,7 @@ Public Class Form1
     ''' <summary>
     ''' The event can arrive off the UI thread, so the labels are updated through Invoke.
     ''' </summary>
-    Private Sub hw_OnWebServerStarted(url As String) Handles hardwareMonitor.OnWebServerStarted
+    Private Sub hardwareMonitor_OnWebServerStarted(url As String) Handles hardwareMonitor.OnWebServerStarted
         If Me.InvokeRequired Then
             Me.Invoke(New MethodInvoker(AddressOf OnStarted))
         Else
@@ -866,13 +866,12 @@ Public Class Form1
         lbor.Visible = True
         linkapi.Visible = True
         ' Tampilkan alamat IP lokal di label atau tempat lain
-        Dim localhost = GetLocalIPAddress()
-        Dim networkurl = "http://" & localhost & ":"
-        Dim webServerUrl As String = hardwareMonitor.GetWebServerURL()
+        Dim localIP = GetLocalIPAddress()
+        Dim networkurl = "http://" & localIP & ":"
+        webServerUrl = hardwareMonitor.GetWebServerURL()
         Dim serverUri As New System.Uri(webServerUrl)
-        urls = hardwareMonitor.GetWebServerURL()
         ' The port is read from the server URL, not assumed to be the 8080 requested at startup.
-        ports = serverUri.Port
+        webServerPort = serverUri.Port
         linkweb.Text = networkurl & serverUri.Port
         linkapi.Text = networkurl & serverUri.Port & "/api"
     End Sub

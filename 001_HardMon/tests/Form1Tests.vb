@@ -188,8 +188,8 @@ Public Class Form1Tests
         WithStartedForm(Sub(form)
                             Dim machine As TreeNodeAdv = form.TreeViewAdv1.Root.Children(0)
                             Dim sensor As Object = ClocksRow(form).Children(0).Tag
-                            url = form.urls
-                            form.urls = Nothing
+                            url = form.webServerUrl
+                            form.webServerUrl = Nothing
                             form.RefreshToolStripMenuItem1.PerformClick()
                             Assert.NotSame(machine.Tag, form.TreeViewAdv1.Root.Children(0).Tag)
                             Dim rebuilt As TreeNodeAdv = ClocksRow(form).Children(0)
@@ -198,11 +198,11 @@ Public Class Form1Tests
                             Assert.Matches("^Monitoring Data refreshed at \d\d:\d\d:\d\d$", form.lbstatus1.Text)
                             ' the new monitor serves the API in its turn
                             Dim deadline As Date = Now.AddSeconds(10)
-                            While form.urls Is Nothing AndAlso Now < deadline
+                            While form.webServerUrl Is Nothing AndAlso Now < deadline
                                 Application.DoEvents()
                                 Thread.Sleep(50)
                             End While
-                            Assert.Contains("""groups""", New Net.WebClient().DownloadString(form.urls & "api"))
+                            Assert.Contains("""groups""", New Net.WebClient().DownloadString(form.webServerUrl & "api"))
                         End Sub)
         ' once the window has closed, no monitor from before the refresh still serves
         Assert.Throws(Of Net.WebException)(Function() New Net.WebClient().DownloadString(url))
@@ -216,7 +216,7 @@ Public Class Form1Tests
         WithStartedForm(Sub(form)
                             File.WriteAllText(report, "<table></table>")
                             File.WriteAllText(debugJson, "[]")
-                            url = form.urls
+                            url = form.webServerUrl
                             Assert.Contains("""groups""", New Net.WebClient().DownloadString(url & "api"))
                             form.ExitToolStripMenuItem1.PerformClick()
                         End Sub)
